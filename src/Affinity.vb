@@ -202,7 +202,7 @@ Public Class Affinity
                     StoreDoc = New XmlDocument
                     StoreDoc.LoadXml(StoreDetail)
                 Else
-                    Throw New ApplicationException(Head + " - ssp_GetStoreDetails4PrintOut")
+                    Throw New ApplicationException(StoreDetail + " - ssp_GetStoreDetails4PrintOut")
                 End If
 
             End If
@@ -229,7 +229,7 @@ Public Class Affinity
                         CustomerDetailDoc = New XmlDocument
                         CustomerDetailDoc.LoadXml(CustomerDetailString)
                     Else
-                        Throw New ApplicationException(Head + " - ssp_GetCustomerDetails4PrintOut")
+                        Throw New ApplicationException(CustomerDetailString + " - ssp_GetCustomerDetails4PrintOut")
                     End If
 
                     Dim Customer As XmlNode = CustomerDetailDoc.DocumentElement.SelectSingleNode("//CustomerDetails/Customer")
