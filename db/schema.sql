@@ -21,7 +21,7 @@ CREATE TABLE BillHeader (
     BillSeries text NOT NULL,
     BillNumber integer NOT NULL,
     BillType integer NOT NULL,
-    CustomerCode integer NOT NULL DEFAULT 0,
+    CustomerCode text NOT NULL DEFAULT '0',
     OrderReference text, LRNumber text, LRDate date, NoofCases integer, DeliveryDate date,
     Transport text, DueDate date, DiscountAmount numeric(12,2), TotalVAT numeric(12,2),
     ROD numeric(12,2), BillAmount numeric(12,2), AdditionalInformation text,

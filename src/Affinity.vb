@@ -218,7 +218,7 @@ Public Class Affinity
             If BillHeader.Attributes("CustomerCode") IsNot Nothing AndAlso Trim(BillHeader.Attributes("CustomerCode").Value) <> "" Then
 
                 xcustomercode = BillHeader.Attributes("CustomerCode").Value
-                If xcustomercode <> "" And xcustomercode <> 0 And xcustomercode IsNot Nothing Then
+                If xcustomercode <> "" And Val(xcustomercode) <> 0 And xcustomercode IsNot Nothing Then
 
                     Dim CustomerDetailString As String
 
@@ -520,7 +520,7 @@ Public Class Affinity
                 ' Missing other-info records, or a failed lookup of the despatch agent or
                 ' destination, leave those cells blank and do not stop the print. A code of 0
                 ' means there is nothing to look up.
-                T = New Fennoren.Shopaid.Data4Sql.DCHeaderOtherInfo("StoreCode = " & StoreCode & " AND BillSeries='" & Replace(Print_TransactionSeries, "'", "''") & "' AND BillDate='" & Print_TransactionDate & "' AND BillNumber='" & Print_TransactionNumber & "' ", Con)
+                T = New Fennoren.Shopaid.Data4Sql.DCHeaderOtherInfo("StoreCode = " & StoreCode & " AND BillSeries='" & Replace(Print_TransactionSeries, "'", "''") & "' AND BillDate='" & Format(Print_TransactionDate, "yyyy-MM-dd") & "' AND BillNumber='" & Print_TransactionNumber & "' ", Con)
 
                 ErrorCheck = "49"
                 ErrorCheck = "50"
@@ -746,6 +746,7 @@ Public Class Affinity
                         Report.TableDes.Rows(k + 1).Cells(0).Text = dtGSTDetails.Rows(k).Item("Description")
                         Report.TableDes.Rows(k + 1).Cells(1).Text = dtGSTDetails.Rows(k).Item("TaxAmount")
                     Next
+                    TableFont.Dispose()
 
                     ErrorCheck = "83"
                 End If
@@ -754,7 +755,7 @@ Public Class Affinity
         Catch ex As Exception
             Throw New ApplicationException("Error At : " & ErrorCheck & "     Error : " & ex.Message)
         Finally
-            If Con.State <> ConnectionState.Closed Then Con.Close()
+            If Con IsNot Nothing AndAlso Con.State <> ConnectionState.Closed Then Con.Close()
         End Try
     End Function
 End Class

@@ -47,6 +47,13 @@ Public Class PrintTests
     End Sub
 
     <Fact>
+    Public Sub PrintsASaleWithACustomerCodeThatIsNoNumberWithoutBuyer()
+        Dim Output As String = Print(44)
+        Assert.Contains("CellAmtWords: Rupees One Hundred Five Only", Output)
+        Assert.DoesNotContain("lblBuystrore", Output)
+    End Sub
+
+    <Fact>
     Public Sub ABillThatIsNotThereEndsAtTheHeader()
         Dim Print As New Affinity With {.StoreCode = 1, .TransactionDate = New Date(2026, 12, 1), .TransactionSeries = "IS", .TransactionNumber = 99}
         Dim Failure = Assert.Throws(Of ApplicationException)(Function() Print.CreatePrint())
