@@ -49,7 +49,7 @@ Public Class Affinity
     Dim PrecisionText As String
     Dim StoreDetail As String
     Dim ParamTable As System.Collections.Hashtable
-    Dim T As Fennoren.Shopaid.Data4Sql.DCHeaderOtherInfo
+    Dim OtherInfo As Fennoren.Shopaid.Data4Sql.DCHeaderOtherInfo
     ''' <summary>
     ''' This holds the last step reached in CreatePrint. It is copied into the exception message
     ''' at the end, so keep setting it before each risky step. Some marker values are used at
@@ -153,10 +153,10 @@ Public Class Affinity
             ParamTable.Add("BSeries", Print_TransactionSeries)
             ParamTable.Add("BNumber", Print_TransactionNumber)
             ParamTable.Add("SCode", StoreCode)
-            Dim TransactionNumber As String
+            Dim InvoiceNumber As String
             ' This is the invoice number printed on the bill: the series text followed by the
             ' number, so series "IS" and number 42 give "IS42".
-            TransactionNumber = Print_TransactionSeries & CStr(Print_TransactionNumber)
+            InvoiceNumber = Print_TransactionSeries & CStr(Print_TransactionNumber)
 
             Dim Head As String = BillPrintHelper.GetBillCopyHeader4Print(Con, ParamTable, 2)
             ErrorCheck = "4"
@@ -189,7 +189,7 @@ Public Class Affinity
 
             ErrorCheck = "8"
 
-            Dim StoreDocument As XmlDocument
+            Dim BuyerStoreDoc As XmlDocument
             Dim StoreDoc As XmlDocument
             ' A nonzero StoreCode is required. The seller Store node below is read from
             ' StoreDoc without a check, and StoreDoc is loaded only inside this block.
@@ -405,8 +405,8 @@ Public Class Affinity
 
 
                 If StoreDetail.Contains("<StoreDetails>") Then
-                    StoreDocument = New XmlDocument
-                    StoreDocument.LoadXml(StoreDetail)
+                    BuyerStoreDoc = New XmlDocument
+                    BuyerStoreDoc.LoadXml(StoreDetail)
                 Else
                     Throw New ApplicationException(StoreDetail + "-" + "ssp_GetStoreDetails4PrintOut")
                 End If
@@ -414,7 +414,7 @@ Public Class Affinity
                 ' From here on, Store refers to the buyer store whenever CustomerCode is
                 ' nonzero. Later reads of Store, including Precision, then come from the buyer
                 ' rather than the seller.
-                Store = StoreDocument.SelectSingleNode("//StoreDetails/Store")
+                Store = BuyerStoreDoc.SelectSingleNode("//StoreDetails/Store")
                 cityname = Store.Attributes("CityName").Value
             End If
 
@@ -456,7 +456,7 @@ Public Class Affinity
 
             ErrorCheck = "44"
 
-            Report.cellInvoiceNo.Text = TransactionNumber
+            Report.cellInvoiceNo.Text = InvoiceNumber
 
             ErrorCheck = "45"
             Dim DocNo As String = ""
@@ -520,27 +520,27 @@ Public Class Affinity
                 ' Missing other-info records, or a failed lookup of the despatch agent or
                 ' destination, leave those cells blank and do not stop the print. A code of 0
                 ' means there is nothing to look up.
-                T = New Fennoren.Shopaid.Data4Sql.DCHeaderOtherInfo("StoreCode = " & StoreCode & " AND BillSeries='" & Replace(Print_TransactionSeries, "'", "''") & "' AND BillDate='" & Format(Print_TransactionDate, "yyyy-MM-dd") & "' AND BillNumber='" & Print_TransactionNumber & "' ", Con)
+                OtherInfo = New Fennoren.Shopaid.Data4Sql.DCHeaderOtherInfo("StoreCode = " & StoreCode & " AND BillSeries='" & Replace(Print_TransactionSeries, "'", "''") & "' AND BillDate='" & Format(Print_TransactionDate, "yyyy-MM-dd") & "' AND BillNumber='" & Print_TransactionNumber & "' ", Con)
 
                 ErrorCheck = "49"
                 ErrorCheck = "50"
                 ErrorCheck = "51"
 
                 ErrorCheck = "52"
-                If T.DocByCode <> 0 Then
+                If OtherInfo.DocByCode <> 0 Then
                     Try
-                        Dim Do1 As New Fennoren.Shopaid.Data4Sql.DocBy("DocByCode=" & T.DocByCode, Con)
-                        Report.CellDespatchThro.Text = Do1.DocByName
+                        Dim DespatchAgent As New Fennoren.Shopaid.Data4Sql.DocBy("DocByCode=" & OtherInfo.DocByCode, Con)
+                        Report.CellDespatchThro.Text = DespatchAgent.DocByName
                     Catch de As Fennoren.Shopaid.DocByNotFoundException
                     Catch de1 As Exception
                     End Try
                 End If
 
                 ErrorCheck = "53"
-                If T.Destination <> 0 Then
+                If OtherInfo.Destination <> 0 Then
                     Try
-                        Dim a1 As New Fennoren.Shopaid.Data4Sql.Area("AreaCode=" & T.Destination, Con)
-                        Report.cellDestinations.Text = a1.AreaName
+                        Dim DestinationArea As New Fennoren.Shopaid.Data4Sql.Area("AreaCode=" & OtherInfo.Destination, Con)
+                        Report.cellDestinations.Text = DestinationArea.AreaName
                     Catch ae As Fennoren.Shopaid.AreaNotFoundException
                     Catch ae2 As Exception
                     End Try
