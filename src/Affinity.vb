@@ -156,7 +156,7 @@ Public Class Affinity
             Dim InvoiceNumber As String
             ' This is the invoice number printed on the bill: the series text followed by the
             ' number, so series "IS" and number 42 give "IS42".
-            InvoiceNumber = Print_TransactionSeries & CStr(Print_TransactionNumber)
+            InvoiceNumber = Print_TransactionSeries & Print_TransactionNumber
 
             Dim Head As String = BillPrintHelper.GetBillCopyHeader4Print(Con, ParamTable, 2)
             ErrorCheck = "4"
@@ -260,7 +260,7 @@ Public Class Affinity
                     index = 0
                 Else
                     index = index + 1
-                    row("SNo") = CStr(sno) & "." & CStr(index)
+                    row("SNo") = sno & "." & index
                 End If
             Next
             ErrorCheck = "14"
@@ -270,10 +270,10 @@ Public Class Affinity
             ProductRows = BodyDoc.DocumentElement.SelectNodes("//BillInfo/Product")
 
             ErrorCheck = "15"
-            Dim gtax As Decimal = 0S
-            Dim gtotal As Decimal = 0S
-            Dim GDisc As Decimal = 0S
-            Dim GTotalWOTax As Decimal = 0S
+            Dim gtax As Decimal = 0
+            Dim gtotal As Decimal = 0
+            Dim GDisc As Decimal = 0
+            Dim GTotalWOTax As Decimal = 0
             Dim gqty As Integer = 0
             Dim gpdisc As Double = 0
             Dim gmrp As Double = 0
@@ -284,7 +284,7 @@ Public Class Affinity
             ' Nothing. Quantity goes into an Integer, so each line's quantity is rounded as it
             ' is added.
             For Each Product As Object In ProductRows
-                gtax += Val((Product.Attributes("TaxAmount").value))
+                gtax += Val(Product.Attributes("TaxAmount").value)
                 gtotal += Val(Product.Attributes("TransactionAmount").value)
                 gqty += Val(Product.Attributes("Quantity").value)
                 gpdisc += Val(Product.Attributes("PDiscountAmt").value)
@@ -600,7 +600,6 @@ Public Class Affinity
 
             ErrorCheck = "65"
             Report.CellTotalwitoTax.Text = String.Format("{0:F2}", totalwotax)
-            Report.CellTotalwitoTax.Text = String.Format("{0:F2}", totalwotax)
 
             ErrorCheck = "66"
             If BillHeader.Attributes("DiscountAmount") IsNot Nothing AndAlso Trim(BillHeader.Attributes("DiscountAmount").Value) <> "" Then
@@ -710,7 +709,7 @@ Public Class Affinity
                     tablerowcount = ivcnt - 2
                     Dim fontName As String = "Tahoma"
                     Dim fontsize As Integer = 8
-                    Dim TableFont As Font = New Font("Tahoma", 8.25F, FontStyle.Bold)
+                    Dim TableFont As Font = New Font(fontName, 8.25F, FontStyle.Bold)
                     For i As Integer = 0 To tablerowcount - 1
 
                         Dim drowCopyInMapping As DataRow = dtDescMapping.NewRow()
